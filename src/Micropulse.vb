@@ -204,7 +204,6 @@ Public Class Micropulse
             End If
         End If
         If Motorlab.Isconnected = 0 Or Motorlab.PowerIsOn = 0 Then
-            Motorlab.MdiParent = Me
             Motorlab.Show()
             Motorlab.WindowState = FormWindowState.Normal
             Motorlab.Focus()
@@ -255,7 +254,6 @@ Public Class Micropulse
             End If
         End If
         If Motorlab.Isconnected = 0 Or Motorlab.PowerIsOn = 0 Then
-            Motorlab.MdiParent = Me
             Motorlab.Show()
             Motorlab.WindowState = FormWindowState.Normal
             Motorlab.Focus()

@@ -93,6 +93,7 @@ Partial Class Motorlab
         Me.cver = New System.Windows.Forms.Label()
         Me.pontext = New System.Windows.Forms.Label()
         Me.mAlabel = New System.Windows.Forms.Label()
+        Me.showmicropulse = New System.Windows.Forms.Button()
         CType(Me.wheelbox, System.ComponentModel.ISupportInitialize).BeginInit()
         CType(Me.Vs_TrackBar, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.GroupBox1.SuspendLayout()
@@ -763,11 +764,21 @@ Partial Class Motorlab
         Me.mAlabel.Text = "0 mA"
         Me.mAlabel.Visible = False
         '
+        'showmicropulse
+        '
+        Me.showmicropulse.Location = New System.Drawing.Point(1101, 660)
+        Me.showmicropulse.Name = "showmicropulse"
+        Me.showmicropulse.Size = New System.Drawing.Size(140, 24)
+        Me.showmicropulse.TabIndex = 56
+        Me.showmicropulse.Text = "Micropulse"
+        Me.showmicropulse.UseVisualStyleBackColor = True
+        '
         'Motorlab
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.ClientSize = New System.Drawing.Size(1276, 742)
+        Me.Controls.Add(Me.showmicropulse)
         Me.Controls.Add(Me.mAlabel)
         Me.Controls.Add(Me.pontext)
         Me.Controls.Add(Me.cver)
@@ -893,5 +904,6 @@ Partial Class Motorlab
     Friend WithEvents cver As System.Windows.Forms.Label
     Friend WithEvents pontext As System.Windows.Forms.Label
     Friend WithEvents mAlabel As System.Windows.Forms.Label
+    Friend WithEvents showmicropulse As System.Windows.Forms.Button
 
 End Class

@@ -1455,6 +1455,10 @@ Public Class Motorlab
         Motorlog.Checked = True
     End Sub
 
+    Private Sub showmicropulse_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles showmicropulse.Click
+        Micropulse.Show()
+    End Sub
+
     ''' <summary>
     ''' Writes the LED value, or when it is 0 or empty reads the stored one back, then runs a sensor
     ''' sample series and plots it.
