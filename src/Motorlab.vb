@@ -1278,7 +1278,7 @@ Public Class Motorlab
             If value > temp Then
                 If value > tunerpm Then
                     If Not value - temp = 0 Then
-                        speedvs = (dotopp - 1) * 100 + 100 * (value - tunerpm) / (value - temp)
+                        speedvs = (dotopp - 1) * 100 + 100 * (tunerpm - temp) / (value - temp)
                     End If
                 End If
             Else
