@@ -8,9 +8,8 @@ Public Class MicropulseTests
     Private Shared Function Opened(ByVal lab As Motorlab) As Micropulse
         MotorlabTests.Motor(lab, 1)
         lab.SendContCom("WD50@4,WD400@6,WD2500@16")
-        lab.showmicropulse.PerformClick()
         Dim mp = Twindemo.My.MyProject.Forms.Micropulse
-        Open(mp)
+        Open(mp, Sub() lab.showmicropulse.PerformClick())
         Return mp
     End Function
 
@@ -19,10 +18,7 @@ Public Class MicropulseTests
         Run(Sub(lab)
                 If lab.Isconnected = 1 Then lab.Connect.PerformClick()
                 Dim mp = Twindemo.My.MyProject.Forms.Micropulse
-                Dim asked = Answering("Yes", Sub()
-                                                 lab.showmicropulse.PerformClick()
-                                                 Open(mp)
-                                             End Sub)
+                Dim asked = Answering("Yes", Sub() Open(mp, Sub() lab.showmicropulse.PerformClick()))
                 Assert.Equal({"Device not Connected Do you want to connect now?", "Driver has no power. Do you want to set Power On now?"}, asked)
                 Assert.Equal(Twindemo.My.MyProject.Forms.Motorsetup.motornavn & " - " & lab.Configdisplay.Text, mp.micpulsmotorconfig.Text)
                 Assert.Equal(CInt(lab.curmotorpos()), mp.curupstep)

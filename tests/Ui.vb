@@ -64,14 +64,15 @@ Friend Module Ui
     End Sub
 
     ''' <summary>
-    ''' Shows a form as the active window and waits until its Activated handler has run.
+    ''' Shows a form as the active window, through show where given, and waits until its Activated
+    ''' handler has run.
     ''' </summary>
-    Public Sub Open(ByVal f As Form)
-        Dim seen As Boolean = Form.ActiveForm Is f
+    Public Sub Open(ByVal f As Form, Optional ByVal show As Action = Nothing)
+        Dim seen As Boolean = show Is Nothing AndAlso Form.ActiveForm Is f
         Dim mark As EventHandler = Sub(s, e) seen = True
         AddHandler f.Activated, mark
         Try
-            f.Show()
+            If show Is Nothing Then f.Show() Else show()
             Dim sw = Stopwatch.StartNew()
             Until(Function()
                       ' As the user's click does, through the window manager, which refuses a
