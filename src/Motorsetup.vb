@@ -8,11 +8,11 @@ Public Class Motorsetup
     Public maxsupplycur As Integer
 
     ''' <summary>
-    ''' Reads the block of motor 1..4 from address 48 + 24 * (motor - 1) and makes it the current config.
+    ''' Reads the block of motor 1..4, which starts at Motorlab.mem(motor), and makes it the current config.
     ''' </summary>
     Public Sub getmotorconfig(ByVal motor As Integer)
         Dim b, i As Integer
-        b = 48 + 24 * (motor - 1)
+        b = Motorlab.mem(motor)
         maxsupplycur = Motorlab.Readmem("D", b + 10)
         senstype = Motorlab.Readmem("", b + 12)
         fullcpr = Motorlab.Readmem("D", b + 13)
