@@ -68,6 +68,9 @@ Module Pcbm_control
     ''' Runs Motorlab's default instance, through which Micropulse reads and drives it.
     ''' </summary>
     Public Sub Main()
+        ' Motorlab ends the program with End, which skips disposing it; Mono would then dispose it from
+        ' its finalizer after its fonts are gone and fail laying it out, so it is disposed at exit.
+        AddHandler AppDomain.CurrentDomain.ProcessExit, AddressOf My.Forms.Motorlab.Dispose
         Application.Run(Motorlab)
     End Sub
 End Module

@@ -276,18 +276,40 @@ Public Class MotorlabTests
 
     <Fact>
     Public Sub ClosingTheWindowEndsTheProgram()
-        Dim windows = Function() Wmctrl("-l").Split({vbLf}, StringSplitOptions.RemoveEmptyEntries).Select(Function(l) l.Split(" "c)(0))
-        Run(Sub(lab) Application.DoEvents())
+        ' As its own process, through Micropulse's connect and power questions, after which Mono once
+        ' disposed Motorlab from its finalizer at exit and the program ended with an exception.
+        Dim windows = Function() Wmctrl("-l").Split({vbLf}, StringSplitOptions.RemoveEmptyEntries)
+        Dim button As Point
+        Run(Sub(lab) button = lab.showmicropulse.PointToScreen(New Point(lab.showmicropulse.Width \ 2, lab.showmicropulse.Height \ 2)))
         Dim before = windows()
-        Using program = Process.Start(New ProcessStartInfo("mono", """" & GetType(Motorlab).Assembly.Location & """") With {.UseShellExecute = False})
-            Dim sw = Stopwatch.StartNew()
-            Do Until windows().Except(before).Any()
-                Assert.True(sw.ElapsedMilliseconds < 20000, "no window")
-                Threading.Thread.Sleep(100)
-            Loop
+        Dim appears = Function(title As String) As String
+                          Dim sw = Stopwatch.StartNew()
+                          Do
+                              Dim found = windows().Except(before).FirstOrDefault(Function(l) l.EndsWith(" " & title))
+                              If found IsNot Nothing Then Return found.Split(" "c)(0)
+                              Assert.True(sw.ElapsedMilliseconds < 20000, title)
+                              Threading.Thread.Sleep(100)
+                          Loop
+                      End Function
+        Dim goes = Sub(window As String) Run(Sub(lab) Until(Function() Not windows().Any(Function(l) l.StartsWith(window))))
+        Using program = Process.Start(New ProcessStartInfo("mono", """" & New Uri(GetType(Motorlab).Assembly.CodeBase).LocalPath & """") With {.UseShellExecute = False})
+            Dim main = appears("Motorlab")
             Threading.Thread.Sleep(1000)
-            Wmctrl("-i -c " & windows().Except(before).First())
+            Wmctrl("-i -a " & main)
+            Threading.Thread.Sleep(500)
+            Click(button)
+            For Each question In {"No Device", "No Power"}
+                Dim box = appears(question)
+                Wmctrl("-i -a " & box)
+                Hold(XK_Return, Sub() goes(box))
+            Next
+            Threading.Thread.Sleep(1000)
+            Dim micropulse = appears("Micropulse")
+            Wmctrl("-i -c " & micropulse)
+            goes(micropulse)
+            Wmctrl("-i -c " & main)
             Assert.True(program.WaitForExit(10000))
+            Assert.Equal(0, program.ExitCode)
         End Using
     End Sub
 

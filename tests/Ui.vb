@@ -11,6 +11,8 @@ Friend Module Ui
     Private Declare Function XAutoRepeatOff Lib "libX11.so.6" (ByVal display As IntPtr) As Integer
     Private Declare Function XSync Lib "libX11.so.6" (ByVal display As IntPtr, ByVal discard As Boolean) As Integer
     Private Declare Function XTestFakeKeyEvent Lib "libXtst.so.6" (ByVal display As IntPtr, ByVal keycode As Integer, ByVal press As Boolean, ByVal delay As IntPtr) As Integer
+    Private Declare Function XTestFakeMotionEvent Lib "libXtst.so.6" (ByVal display As IntPtr, ByVal screen As Integer, ByVal x As Integer, ByVal y As Integer, ByVal delay As IntPtr) As Integer
+    Private Declare Function XTestFakeButtonEvent Lib "libXtst.so.6" (ByVal display As IntPtr, ByVal button As Integer, ByVal press As Boolean, ByVal delay As IntPtr) As Integer
 
     Public Const XK_Return As Integer = &HFF0D
     Public Const XK_Escape As Integer = &HFF1B
@@ -149,6 +151,16 @@ Friend Module Ui
             XSync(display, False)
             Application.DoEvents()
         End Try
+    End Sub
+
+    ''' <summary>
+    ''' Clicks the left mouse button at a point on the screen, through the X server as a user does.
+    ''' </summary>
+    Public Sub Click(ByVal p As Point)
+        XTestFakeMotionEvent(display, -1, p.X, p.Y, IntPtr.Zero)
+        XTestFakeButtonEvent(display, 1, True, IntPtr.Zero)
+        XTestFakeButtonEvent(display, 1, False, IntPtr.Zero)
+        XSync(display, False)
     End Sub
 
     ''' <summary>
