@@ -283,15 +283,14 @@ Public Class MotorlabTests
         Run(Sub(lab) button = lab.showmicropulse.PointToScreen(New Point(lab.showmicropulse.Width \ 2, lab.showmicropulse.Height \ 2)))
         Dim before = windows()
         Dim appears = Function(title As String) As String
-                          Dim sw = Stopwatch.StartNew()
-                          Do
-                              Dim found = windows().Except(before).FirstOrDefault(Function(l) l.EndsWith(" " & title))
-                              If found IsNot Nothing Then Return found.Split(" "c)(0)
-                              Assert.True(sw.ElapsedMilliseconds < 20000, title)
-                              Threading.Thread.Sleep(100)
-                          Loop
+                          Dim found As String = Nothing
+                          Run(Sub(lab) Until(Function()
+                                                 found = windows().Except(before).FirstOrDefault(Function(l) l.EndsWith(" " & title))
+                                                 Return found IsNot Nothing
+                                             End Function))
+                          Return found.Split(" "c)(0)
                       End Function
-        Dim goes = Sub(window As String) Run(Sub(lab) Until(Function() Not windows().Any(Function(l) l.StartsWith(window))))
+        Dim gone = Function(window As String) Not windows().Any(Function(l) l.StartsWith(window))
         Using program = Process.Start(New ProcessStartInfo("mono", """" & New Uri(GetType(Motorlab).Assembly.CodeBase).LocalPath & """") With {.UseShellExecute = False})
             Dim main = appears("Motorlab")
             Threading.Thread.Sleep(1000)
@@ -301,12 +300,12 @@ Public Class MotorlabTests
             For Each question In {"No Device", "No Power"}
                 Dim box = appears(question)
                 Wmctrl("-i -a " & box)
-                Hold(XK_Return, Sub() goes(box))
+                Run(Sub(lab) Hold(XK_Return, Sub() Until(Function() gone(box))))
             Next
             Threading.Thread.Sleep(1000)
             Dim micropulse = appears("Micropulse")
             Wmctrl("-i -c " & micropulse)
-            goes(micropulse)
+            Run(Sub(lab) Until(Function() gone(micropulse)))
             Wmctrl("-i -c " & main)
             Assert.True(program.WaitForExit(10000))
             Assert.Equal(0, program.ExitCode)
