@@ -96,6 +96,7 @@ Public Class Motorlab
 
                 ' RTrim drops the spare buffer byte, and also any trailing spaces the device sent.
                 res = res & RTrim(read_string)
+                cntsec = 0
             End If
             ' The prompt test below runs only when no "<" has been seen, or when the reply after
             ' "<" has stopped growing for 10 ms. A ">" inside a reply that is still arriving
@@ -114,17 +115,16 @@ Public Class Motorlab
 
             Sleep(1)
 
-            ' cntsec counts loop passes, not milliseconds. Each pass sleeps at least 1 ms, or 11
-            ' ms while waiting after "<", so the real wait is at least maxtid ms. The timeout
-            ' fires only while fewer than 2 characters have arrived; a partial reply keeps the
-            ' loop waiting for the prompt.
+            ' cntsec counts loop passes since data last arrived, not milliseconds. Each pass sleeps
+            ' at least 1 ms, or 11 ms while waiting after "<", so the real wait is at least maxtid
+            ' ms. A reply that stops before its prompt also ends with the timeout.
             cntsec = cntsec + 1
             startut = cntsec * (1 + 5)  ' max ventetid første 100 tegn i total cntsec*1+5 ms
             If startut < 0 Then startut = 0
             If startut > antal Then startut = antal
 
             ' else (i=0) timeout fortsætter loop
-            If (cntsec * 1) > maxtid And Len(res) < 2 Then i = 3 : res = "No response - timeout in " & Str(maxtid) & "ms :" & res
+            If (cntsec * 1) > maxtid Then i = 3 : res = "No response - timeout in " & Str(maxtid) & "ms :" & res
             ' Escape pulses DTR for 10 ms and leaves it cleared, its resting level from
             ' OpenCommPort. The loop still waits for the prompt or the timeout.
             If GetAsyncKeyState(Windows.Forms.Keys.Escape) Then
