@@ -162,6 +162,7 @@ Public Class Motorlab
                 Exit Sub
             End If
             OpenCommPort()
+            If Isconnected = 0 Then Exit Sub
         End If
 
         Dim antal As Integer

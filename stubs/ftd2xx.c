@@ -18,6 +18,7 @@
 #define FT_OK 0
 #define FT_INVALID_HANDLE 1
 #define FT_DEVICE_NOT_FOUND 2
+#define FT_DEVICE_NOT_OPENED 3
 #define FT_LIST_NUMBER_ONLY 0x80000000u
 #define FT_LIST_BY_INDEX 0x40000000u
 #define FT_OPEN_BY_DESCRIPTION 2
@@ -346,6 +347,10 @@ int FT_OpenEx(const char *arg, int flags, int *handle)
         defaults();
         pthread_create(&t, NULL, worker, NULL);
         started = 1;
+    }
+    if (is_open) { /* the adapter is held by an earlier open, as by another program */
+        pthread_mutex_unlock(&lock);
+        return FT_DEVICE_NOT_OPENED;
     }
     is_open = 1;
     txlen = rxlen = 0;

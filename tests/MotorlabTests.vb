@@ -38,6 +38,13 @@ Public Class MotorlabTests
     Public Sub PowerConnectsAsksAndReadsTheSetup()
         Run(Sub(lab)
                 If lab.Isconnected = 1 Then lab.Connect.PerformClick()
+                ' While another program holds the adapter the connect fails, and power stays off.
+                Dim held As Integer
+                Assert.Equal(FT_OK, FT_OpenByDescription("BRIBEZA Twin Motor Kit", FT_OPEN_BY_DESCRIPTION, held))
+                Dim refused = Answering("Yes", Sub() lab.Power.PerformClick())
+                FT_Close(held)
+                Assert.Equal({"Device not connected." & vbCr & "Connect now?"}, refused)
+                Assert.Equal(0, lab.PowerIsOn)
                 Dim asked = Answering("Yes", Sub() lab.Power.PerformClick())
                 Assert.Equal({"Device not connected." & vbCr & "Connect now?"}, asked)
                 Assert.Equal(Color.Green, lab.Power.BackColor)
