@@ -185,11 +185,15 @@ Public Class Micropulse
     End Sub
     ''' <summary>
     ''' Runs on every activation, so the connect and power prompts and the read-back of the settings
-    ''' repeat each time the form regains focus.
+    ''' repeat each time the form regains focus, but not while its own prompts are open, whose
+    ''' closing activates the form. Without a device it ends once Motorlab is brought forward.
     ''' </summary>
     Private Sub Micropulse_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated
         Dim myans As Integer
+        Static asking As Boolean
+        If asking Then Exit Sub
         Me.Update()
+        asking = True
         If Motorlab.Isconnected = 0 Then
             myans = MsgBox("Device not Connected Do you want to connect now?", MsgBoxStyle.YesNo, "No Device")
             If myans = MsgBoxResult.Yes Then
@@ -203,12 +207,14 @@ Public Class Micropulse
                 Motorlab.setpoweron()
             End If
         End If
+        asking = False
         If Motorlab.Isconnected = 0 Or Motorlab.PowerIsOn = 0 Then
             Motorlab.Show()
             Motorlab.WindowState = FormWindowState.Normal
             Motorlab.Focus()
             Motorlab.WindowState = FormWindowState.Maximized
         End If
+        If Motorlab.Isconnected = 0 Then Exit Sub
         Motorlab.SendContCom("Q-")
 
         Motorsetup.getmotorconfig(Motorlab.lastactivemotor)
