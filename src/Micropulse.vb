@@ -420,12 +420,16 @@ Public Class Micropulse
 
     ''' <summary>
     ''' Enter is detected by GetAsyncKeyState(13), the physical key state, not by e.KeyCode.
-    ''' Non-numeric text gives Val 0 and is raised to the slider Minimum of 1.
+    ''' Non-numeric text gives Val 0 and is raised to the slider Minimum of 1; text above the
+    ''' Maximum of 1000 is lowered to it.
     ''' </summary>
     Private Sub uplengthdhow_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles uplengthshow.KeyDown
         If Motorlab.GetAsyncKeyState(13) <> 0 Then
             If Val(uplengthshow.Text) < 1 Then
                 uplengthshow.Text = Str(1)
+            End If
+            If Val(uplengthshow.Text) > 1000 Then
+                uplengthshow.Text = Str(1000)
             End If
             uplength.Value = Val(uplengthshow.Text)
             Motorlab.SendContCom("WD" + Trim(Str(uplength.Value)) + "@4")
@@ -469,6 +473,9 @@ Public Class Micropulse
 
     Private Sub upintervalshow_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles upintervalshow.KeyDown
         If Motorlab.GetAsyncKeyState(13) <> 0 Then
+            ' Clamped to the slider range 0..5000, as the voltage is.
+            If Val(upintervalshow.Text) < 0 Then upintervalshow.Text = Str(0)
+            If Val(upintervalshow.Text) > 5000 Then upintervalshow.Text = Str(5000)
             upinterval.Value = Val(upintervalshow.Text)
             Motorlab.SendContCom("WD" + Trim(Str(upinterval.Value)) + "@6")
             upulsecal()

@@ -73,6 +73,14 @@ Public Class MicropulseTests
                 mp.Button3.PerformClick()
                 Assert.Equal({200, 1, 2500}, {CInt(lab.Readmem("D", 4)), CInt(lab.Readmem("D", 6)), CInt(lab.Readmem("D", 16))})
                 Assert.Equal({200, 1, 2500}, {mp.uplength.Value, mp.upinterval.Value, mp.Drivervoltage.Value})
+                ' Values past a slider's range are written as its end.
+                mp.upintervalshow.Text = "6000"
+                Press(mp.upintervalshow, XK_Return)
+                Assert.Equal(5000, CInt(lab.Readmem("D", 6)))
+                mp.uplengthshow.Text = "2000"
+                Press(mp.uplengthshow, XK_Return)
+                Assert.Equal(1000, CInt(lab.Readmem("D", 4)))
+                mp.Button3.PerformClick()
                 Dim fast = mp.d3
                 mp.uplengthshow.Text = "60"
                 Press(mp.uplengthshow, XK_Return)
