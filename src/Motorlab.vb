@@ -458,8 +458,9 @@ Public Class Motorlab
     End Sub
 
     ''' <summary>
-    ''' Runs each time the form gains focus. The address table, fullstep and spinadr are reset each
-    ''' time, and when connected four reads go to the controller.
+    ''' Runs each time the form gains focus. The address table and spinadr are reset each time,
+    ''' fullstep until a motor's setup has been read, and when connected four reads go to the
+    ''' controller.
     ''' </summary>
     Private Sub Motorlab_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated
         Dim Fileinforementation As FileInfo
@@ -480,7 +481,7 @@ Public Class Motorlab
             mem(anr) = 24 * (anr + 1)
         Next
 
-        fullstep = 0
+        If curmotorconfig = 0 Then fullstep = 0
         spinadr = 235
         If Isconnected = 1 Then
             vuquick.Text = Trim(Str(Readmem("", 18)))

@@ -116,6 +116,13 @@ Public Class MotorlabTests
                 Assert.Equal(2, CInt(lab.Readmem("", 1)))
                 Assert.Equal("Motor #2 Sensor: A Fullstep CPR: 50", lab.Configdisplay.Text)
                 Assert.Equal("Spindle", lab.MotorID.Text)
+                ' Coming back to the window keeps the motor's fullstep count.
+                Using other As New Form With {.Text = "Other"}
+                    Open(other)
+                End Using
+                Open(lab)
+                lab.Button1.PerformClick()
+                Assert.Equal("S50,S-50", lab.comstack.Peek())
                 Assert.True(lab.spindel.Visible)
                 Assert.Equal(CStr(lab.Readmem("L", 240)), lab.maxstrokebox.Text)
                 Assert.False(lab.Sensorcalbox.Visible)
