@@ -425,8 +425,8 @@ Public Class Motorlab
     End Sub
 
     ''' <summary>
-    ''' When connected, reset, purge and close each run only if the previous step succeeded, but the
-    ''' form is marked disconnected and powered off either way.
+    ''' When connected, purge runs only if reset succeeded, while the port is closed and the form is
+    ''' marked disconnected and powered off either way.
     ''' </summary>
     Private Sub Connect_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Connect.Click
 
@@ -437,10 +437,8 @@ Public Class Motorlab
             FT_Status = FT_ResetDevice(FT_Handle)
             If (FT_Status = FT_OK) Then
                 FT_Status = FT_Purge(FT_Handle, FT_PURGE_TX Or FT_PURGE_RX)
-                If (FT_Status = FT_OK) Then
-                    FT_Status = FT_Close(FT_Handle)
-                End If
             End If
+            FT_Status = FT_Close(FT_Handle)
             PortOpen.Text = "Not connected"
             PortOpen.Update()
             Isconnected = 0
@@ -1264,7 +1262,7 @@ Public Class Motorlab
                 ' A timeout ends the tuning only above VS 2500.
                 If InStr(moverespons, "out!") > 0 And speedvs > 2500 Then
                     MsgBox("Motor Time out!", MsgBoxStyle.OkOnly + MsgBoxStyle.Exclamation, "RPM tuning")
-
+                    Lognone.Checked = gemlog
                     Exit Sub
                 End If
                 ' A current warning from the S10 reply lowers the target to the speed reached,
@@ -1294,8 +1292,8 @@ Public Class Motorlab
             VSdisplay.Update()
             ' motorcurpos was read before any tuning move.
             Call SendContCom("G" & Trim(Str(motorcurpos))) ' move selected motor back to its start position
+            Lognone.Checked = gemlog
         End If
-        Lognone.Checked = gemlog
     End Sub
 
     ''' <summary>
@@ -1583,7 +1581,7 @@ Public Class Motorlab
         radis = 2
         prev_y = 0
         prev_x = -1
-        Smax = -1
+        Smax = -6000
         Smin = 6000
         For i = 1 To totsteps
             point_y = (boxhojde / 2) - (sensval(i) / VertStep)
