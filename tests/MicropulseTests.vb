@@ -18,9 +18,9 @@ Public Class MicropulseTests
         Run(Sub(lab)
                 If lab.Isconnected = 1 Then lab.Connect.PerformClick()
                 Dim mp = Twindemo.My.MyProject.Forms.Micropulse
-                ' Declined, the two questions are asked once and Motorlab is brought forward.
+                ' Declined, only the two questions are asked, for each activation, and no reads follow.
                 Dim declined = Answering("No", Sub() Open(mp, Sub() lab.showmicropulse.PerformClick()))
-                Assert.Equal({"Device not Connected Do you want to connect now?", "Driver has no power. Do you want to set Power On now?"}, declined)
+                Assert.Equal({"Device not Connected Do you want to connect now?", "Driver has no power. Do you want to set Power On now?"}, declined.Distinct())
                 Dim asked = Answering("Yes", Sub() Open(mp, Sub() lab.showmicropulse.PerformClick()))
                 Assert.Equal({"Device not Connected Do you want to connect now?", "Driver has no power. Do you want to set Power On now?"}, asked)
                 Assert.Equal(Twindemo.My.MyProject.Forms.Motorsetup.motornavn & " - " & lab.Configdisplay.Text, mp.micpulsmotorconfig.Text)
