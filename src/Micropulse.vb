@@ -25,6 +25,7 @@ Public Class Micropulse
     ''' sits on top and B below, state 2 lights A, 1 lights B, 3 both.
     ''' </summary>
     Private Sub Drawdot(ByVal state As Object)
+        Dim oldpic As Image = sensordot.Image
         Dim sensorpic1 As New Bitmap(50, 40)
         Dim g As Graphics = Graphics.FromImage(sensorpic1)
         Dim mypen As New Pen(Color.Red, 1)
@@ -61,8 +62,13 @@ Public Class Micropulse
                     g.FillEllipse(Brushes.Red, 25, 15, 10, 10)
             End Select
         End If
+        g.Dispose()
+        mypen.Dispose()
+        Letters.Dispose()
+        Letter2.Dispose()
         sensordot.Image = sensorpic1
         sensordot.Update()
+        If oldpic IsNot Nothing Then oldpic.Dispose()
     End Sub
     Private Sub tegnmicropulse(ByVal uprstep As Integer, ByVal upulse As Integer, ByVal count As Integer)
         ' Labels need d2, dm and d3, so an uncalibrated form calibrates first.
@@ -180,7 +186,15 @@ Public Class Micropulse
         g.DrawString("CW →", Letters3, Brushes.Black, CInt(tabs(9) + tabwidth * 0.3), CInt(basey1 + grafhojde * 0.05))
         g.DrawString("← CCW", Letters3, Brushes.Black, CInt(tabs(1) - tabwidth * 0.4), CInt(basey1 + grafhojde * 0.05))
 
+        g.Dispose()
+        For Each p As Pen In {kurvepen0, kurvepen, kurvepenln, myPen, myPen3, myPen4, myPenro}
+            p.Dispose()
+        Next
+        Letters2.Dispose()
+        Letters3.Dispose()
+        Dim oldgraphic As Image = Micropulsegraphic.Image
         Micropulsegraphic.Image = Bitm
+        If oldgraphic IsNot Nothing Then oldgraphic.Dispose()
         Micropulsegraphic.Update()
     End Sub
     ''' <summary>

@@ -1067,7 +1067,14 @@ Public Class Motorlab
         Vs_TrackBar.Update()
         VSdisplay.Text = FormatNumber(Vs_TrackBar.Value, 0)
         VSdisplay.Update()
+        g.Dispose()
+        For Each p As Pen In {hojdepen, evenpen, oddpen, dotpen, edgepen, lockpen, orgpen}
+            p.Dispose()
+        Next
+        font.Dispose()
+        Dim oldwheel As Image = wheelbox.Image
         wheelbox.Image = bt
+        If oldwheel IsNot Nothing Then oldwheel.Dispose()
 
         wheelbox.Update()
     End Sub
@@ -1605,7 +1612,14 @@ Public Class Motorlab
         g.DrawLine(linepen1, brede - 5, CSng(boxhojde - (Smax - Vmin) / VertStep), brede - 5, CSng(boxhojde - (Smin - Vmin) / VertStep))
         ' Short mark at the midpoint between the highest and lowest sample.
         g.DrawLine(linepen1, brede - 8, CSng(boxhojde - (((Smin + Smax) / 2) - Vmin) / VertStep), brede, CSng(boxhojde - (((Smin + Smax) / 2) - Vmin) / VertStep))
+        g.Dispose()
+        For Each p As Pen In {linepen, zeropen, mainpen, linepen0, linepen1, linepen2, linepen3}
+            p.Dispose()
+        Next
+        font.Dispose()
+        Dim oldwheel As Image = wheelbox.Image
         wheelbox.Image = bt
+        If oldwheel IsNot Nothing Then oldwheel.Dispose()
 
         wheelbox.Update()
 
