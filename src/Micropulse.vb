@@ -161,26 +161,26 @@ Public Class Micropulse
         g.DrawLine(kurvepenln, tabs(3), CInt(basey1 + (ld2 * grafhojde)) + 2 * CInt(4 + grafhojde / 40), tabs(6), CInt(basey1 + (ld2 * grafhojde)) + 2 * CInt(4 + grafhojde / 40))
         g.DrawLine(kurvepenln, tabs(3), CInt(basey1 + (ld3 * grafhojde)) + 2 * CInt(4 + grafhojde / 40), tabs(9), CInt(basey1 + (ld3 * grafhojde)) + 2 * CInt(4 + grafhojde / 40))
 
-        g.DrawString(Trim(Str(CInt(roundtotodec(d2)))), Letters2, Brushes.Black, CInt(tabs(2) + 0.3 * tabwidth), CInt(basey1 + ld1 * grafhojde))
-        g.DrawString(Trim(Str(CInt(roundtotodec(d2)))), Letters2, Brushes.Black, CInt(tabs(5) + 0.3 * tabwidth), CInt(basey1 + ld1 * grafhojde))
-        g.DrawString(Trim(Str(CInt(roundtotodec(d2)))), Letters2, Brushes.Black, CInt(tabs(8) + 0.3 * tabwidth), CInt(basey1 + ld1 * grafhojde))
-        g.DrawString(Trim(Str(CInt(roundtotodec(dm)))), Letters2, Brushes.Black, tabs(4), CInt(basey1 + (ld2 * grafhojde)))
-        g.DrawString(Trim(Str(CInt(roundtotodec(d3)))), Letters2, Brushes.Black, tabs(6), CInt(basey1 + (ld3 * grafhojde)))
+        g.DrawString(Trim(Str(CInt(roundtotwodigits(d2)))), Letters2, Brushes.Black, CInt(tabs(2) + 0.3 * tabwidth), CInt(basey1 + ld1 * grafhojde))
+        g.DrawString(Trim(Str(CInt(roundtotwodigits(d2)))), Letters2, Brushes.Black, CInt(tabs(5) + 0.3 * tabwidth), CInt(basey1 + ld1 * grafhojde))
+        g.DrawString(Trim(Str(CInt(roundtotwodigits(d2)))), Letters2, Brushes.Black, CInt(tabs(8) + 0.3 * tabwidth), CInt(basey1 + ld1 * grafhojde))
+        g.DrawString(Trim(Str(CInt(roundtotwodigits(dm)))), Letters2, Brushes.Black, tabs(4), CInt(basey1 + (ld2 * grafhojde)))
+        g.DrawString(Trim(Str(CInt(roundtotwodigits(d3)))), Letters2, Brushes.Black, tabs(6), CInt(basey1 + (ld3 * grafhojde)))
 
 
         ' micstate 0 draws no marker.
-        Dim ellipsoftset As Integer = 15
+        Dim ellipsoffset As Integer = 15
         Select Case micstate
             Case 2 'negative u-pulses, motor turns ccw
-                g.FillEllipse(Brushes.Red, tabs(2) - 5, basey1 - ellipsoftset, 10, 10)
-                g.FillEllipse(Brushes.Red, tabs(8) - 5, basey1 - ellipsoftset, 10, 10)
+                g.FillEllipse(Brushes.Red, tabs(2) - 5, basey1 - ellipsoffset, 10, 10)
+                g.FillEllipse(Brushes.Red, tabs(8) - 5, basey1 - ellipsoffset, 10, 10)
             Case 3 'positive u-pulses, motor turns cw
-                g.FillEllipse(Brushes.Red, tabs(3) - 5, base2ystep - ellipsoftset, 10, 10)
-                g.FillEllipse(Brushes.Red, tabs(9) - 5, base2ystep - ellipsoftset, 10, 10)
+                g.FillEllipse(Brushes.Red, tabs(3) - 5, base2ystep - ellipsoffset, 10, 10)
+                g.FillEllipse(Brushes.Red, tabs(9) - 5, base2ystep - ellipsoffset, 10, 10)
             Case 5 'negative u- ew pulse
-                g.FillEllipse(Brushes.Red, tabs(5) - 5, base2ystep - ellipsoftset, 10, 10)
+                g.FillEllipse(Brushes.Red, tabs(5) - 5, base2ystep - ellipsoffset, 10, 10)
             Case 6 'new position at new pulse the motor turns ccw
-                g.FillEllipse(Brushes.Red, tabs(6) - 5, basey1 - ellipsoftset, 10, 10)
+                g.FillEllipse(Brushes.Red, tabs(6) - 5, basey1 - ellipsoffset, 10, 10)
         End Select
 
         g.DrawString("CW →", Letters3, Brushes.Black, CInt(tabs(9) + tabwidth * 0.3), CInt(basey1 + grafhojde * 0.05))
@@ -387,13 +387,13 @@ Public Class Micropulse
     ''' Keeps two significant digits: pot is adjusted until |x*10^pot| lies in 10..100, then CInt
     ''' rounds. 1234 gives 1200, 0.0456 gives 0.046.
     ''' </summary>
-    Private Function roundtotodec(ByVal x As Single)
+    Private Function roundtotwodigits(ByVal x As Single)
         Dim e As Double
         Dim pot As Integer = 0
         Dim er1 As Integer
         ' Zero is returned at once; the scaling loop would never end on it.
         If x = 0 Then
-            roundtotodec = 0
+            roundtotwodigits = 0
             Exit Function
         End If
         Do While er1 = 0
@@ -409,7 +409,7 @@ Public Class Micropulse
             End If
 
         Loop
-        roundtotodec = (10 ^ -pot) * CInt(x * 10 ^ pot)
+        roundtotwodigits = (10 ^ -pot) * CInt(x * 10 ^ pot)
     End Function
 
     Private Sub uCal_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles uCal.Click
@@ -437,7 +437,7 @@ Public Class Micropulse
     ''' Non-numeric text gives Val 0 and is raised to the slider Minimum of 1; text above the
     ''' Maximum of 1000 is lowered to it.
     ''' </summary>
-    Private Sub uplengthdhow_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles uplengthshow.KeyDown
+    Private Sub uplengthshow_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles uplengthshow.KeyDown
         If Motorlab.GetAsyncKeyState(13) <> 0 Then
             If Val(uplengthshow.Text) < 1 Then
                 uplengthshow.Text = Str(1)

@@ -61,7 +61,7 @@ Public Class Motorlab
     Private Function read_data_until_hak(ByVal maxtid As Integer) As String
         Dim antal, startut, i As Integer
         Dim res As String = ""
-        Dim t, linjeslut, sidelinje As Integer
+        Dim t, linjeslut, steptime As Integer
         Dim prestr As Integer
         Dim sendt As Boolean
         Dim cntsec As Integer
@@ -139,9 +139,9 @@ Public Class Motorlab
         t = InStr(res, "Steptime(us)=", CompareMethod.Binary)  'find step time us  so set read timout
         If t > 0 Then
             linjeslut = InStr(t, res, vbLf, CompareMethod.Binary)
-            sidelinje = Val(Microsoft.VisualBasic.Trim(Microsoft.VisualBasic.Mid(res, t + 13, linjeslut - t - 13)))
-            If sidelinje > 10 Then
-                curstepus = sidelinje
+            steptime = Val(Microsoft.VisualBasic.Trim(Microsoft.VisualBasic.Mid(res, t + 13, linjeslut - t - 13)))
+            If steptime > 10 Then
+                curstepus = steptime
             End If
         End If
         read_data_until_hak = res
@@ -184,18 +184,18 @@ Public Class Motorlab
             pontext.Visible = True
             pontext.Update()
             Dim primcom As String
-            Dim lskat As String
+            Dim read_string As String
             Dim posm, posk As Integer
-            lskat = ""
+            read_string = ""
             ' Drains stale bytes so they are not taken as part of the "P" reply.
             FT_Status = FT_GetQueueStatus(FT_Handle, FT_RxQ_Bytes)
 
             If FT_RxQ_Bytes > 0 Then
                 'Set up a string buffer space
-                lskat = Microsoft.VisualBasic.Space$(FT_RxQ_Bytes + 1)
+                read_string = Microsoft.VisualBasic.Space$(FT_RxQ_Bytes + 1)
 
                 'Read FT_RxQ_Bytes of data into the string buffer
-                FT_Status = FT_Read_String(FT_Handle, lskat, FT_RxQ_Bytes, FT_BytesRead)
+                FT_Status = FT_Read_String(FT_Handle, read_string, FT_RxQ_Bytes, FT_BytesRead)
 
             End If
 
@@ -210,15 +210,15 @@ Public Class Motorlab
 
             If FT_RxQ_Bytes > 0 Then
                 'Set up a string buffer space
-                lskat = Microsoft.VisualBasic.Space$(FT_RxQ_Bytes + 1)
+                read_string = Microsoft.VisualBasic.Space$(FT_RxQ_Bytes + 1)
 
                 'Read FT_RxQ_Bytes of data into the string buffer
-                FT_Status = FT_Read_String(FT_Handle, lskat, FT_RxQ_Bytes, FT_BytesRead)
+                FT_Status = FT_Read_String(FT_Handle, read_string, FT_RxQ_Bytes, FT_BytesRead)
 
             End If
 
-            primres = Trim(lskat)
-            motorrespons = RTrim(lskat)
+            primres = Trim(read_string)
+            motorrespons = RTrim(read_string)
             'Look for contoller version
             If InStr(motorrespons, "***") > 0 Then   ' readout version number
                 posm = InStr(motorrespons, "***")
@@ -461,16 +461,16 @@ Public Class Motorlab
     ''' controller.
     ''' </summary>
     Private Sub Motorlab_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated
-        Dim Fileinforementation As FileInfo
+        Dim fileinformation As FileInfo
         Dim sourcefilepath As String
         Dim linkedDate As DateTime
 
         sourcefilepath = Application.ExecutablePath
 
-        Fileinforementation = New FileInfo(sourcefilepath)
+        fileinformation = New FileInfo(sourcefilepath)
 
 
-        linkedDate = Fileinforementation.LastWriteTime
+        linkedDate = fileinformation.LastWriteTime
         version.Text = "Twindemo v1.2 - " & FormatDateTime(linkedDate, DateFormat.ShortDate)
 
         ' mem(n) = 24*(n+1): the position of motor 1 is at 48, motor 2 at 72, up to 120 for index
@@ -522,7 +522,7 @@ Public Class Motorlab
     ''' </summary>
     Public Sub SendContCom(ByVal comstring)
         Dim pos, posk, posm As Integer
-        Dim lskat, lsketemp, lskat1 As String
+        Dim read_string, replyletter, lskat1 As String
         Dim prestr As String
         Dim retmom As Integer
         Dim restx As String
@@ -545,10 +545,10 @@ Public Class Motorlab
         If FT_RxQ_Bytes > 0 Then
 
             'Set up a string buffer space
-            lskat = Space$(FT_RxQ_Bytes + 1)
+            read_string = Space$(FT_RxQ_Bytes + 1)
 
             'Read FT_RxQ_Bytes of data into the string buffer
-            FT_Status = FT_Read_String(FT_Handle, lskat, FT_RxQ_Bytes, FT_BytesRead)
+            FT_Status = FT_Read_String(FT_Handle, read_string, FT_RxQ_Bytes, FT_BytesRead)
             If FT_Status <> FT_OK Then
                 Exit Sub
             End If
@@ -569,10 +569,10 @@ Public Class Motorlab
             FT_Status = FT_GetQueueStatus(FT_Handle, FT_RxQ_Bytes)
             If FT_RxQ_Bytes > 0 Then
 
-                lskat = Space$(FT_RxQ_Bytes + 1)
+                read_string = Space$(FT_RxQ_Bytes + 1)
                 'Read FT_RxQ_Bytes of data into the string buffer
-                FT_Status = FT_Read_String(FT_Handle, lskat, FT_RxQ_Bytes, FT_BytesRead)
-                motorrespons = RTrim(lskat)
+                FT_Status = FT_Read_String(FT_Handle, read_string, FT_RxQ_Bytes, FT_BytesRead)
+                motorrespons = RTrim(read_string)
                 'Look for contoller version
                 If InStr(motorrespons, "***") > 0 Then   ' readout version number
                     posm = InStr(motorrespons, "***")
@@ -595,9 +595,9 @@ Public Class Motorlab
 
         End If
 
-        lsketemp = Microsoft.VisualBasic.Left(motorrespons, 1)
+        replyletter = Microsoft.VisualBasic.Left(motorrespons, 1)
         Call addtoinfo(motorrespons, Color.Black)
-        If lsketemp = "P" Then
+        If replyletter = "P" Then
             If InStr("*" & Microsoft.VisualBasic.Left(motorrespons, 2), "P-") > 0 Then
                 Power.BackColor = Color.LightGray
             Else
@@ -608,10 +608,10 @@ Public Class Motorlab
             FT_Status = FT_GetQueueStatus(FT_Handle, FT_RxQ_Bytes)
             If FT_RxQ_Bytes > 0 Then
 
-                lskat = Microsoft.VisualBasic.Space$(FT_RxQ_Bytes + 1)
+                read_string = Microsoft.VisualBasic.Space$(FT_RxQ_Bytes + 1)
                 'Read FT_RxQ_Bytes of data into the string buffer
-                FT_Status = FT_Read_String(FT_Handle, lskat, FT_RxQ_Bytes, FT_BytesRead)
-                motorrespons = RTrim(lskat)
+                FT_Status = FT_Read_String(FT_Handle, read_string, FT_RxQ_Bytes, FT_BytesRead)
+                motorrespons = RTrim(read_string)
                 Call addtoinfo(motorrespons, Color.Black)
             End If
             ' A power command always ends by reselecting the last active motor.
@@ -619,7 +619,7 @@ Public Class Motorlab
             Exit Sub
         End If
 
-        If lsketemp = "S" Or lsketemp = "G" Or lsketemp = "U" Or lsketemp = "M" Or lsketemp = "P" Or lsketemp = "Z" Or lsketemp = "E" Or lsketemp = "C" Then
+        If replyletter = "S" Or replyletter = "G" Or replyletter = "U" Or replyletter = "M" Or replyletter = "P" Or replyletter = "Z" Or replyletter = "E" Or replyletter = "C" Then
             primres = motorrespons
             moverespons = primres
             retmom = lastactivemotor
@@ -685,7 +685,7 @@ Public Class Motorlab
                 mAlabel.Visible = True
             End If
 
-            If lsketemp = "M" Then
+            If replyletter = "M" Then
                 ' The motor number comes from the digits in the first three characters of the
                 ' reply. A value of 0, or no digits, leaves the selection as it is.
                 newmnr = Val(Regex.Replace(Microsoft.VisualBasic.Mid(primres, 1, 3), "[^-\d]", ""))
@@ -698,7 +698,7 @@ Public Class Motorlab
                     readmotorsetup()
                 End If
             End If
-            If lsketemp = "G" Or lsketemp = "S" Or lsketemp = "E" Then '  read Start pos and End pos to specify direction
+            If replyletter = "G" Or replyletter = "S" Or replyletter = "E" Then '  read Start pos and End pos to specify direction
 
                 pos = InStr(primres, "Start")
                 If pos Then
@@ -731,7 +731,7 @@ Public Class Motorlab
 
                 End If
             End If
-            If (lsketemp = "U") And (InStr(primres, "Micro") > 0 And InStr(primres, "Sensor") > 0) Then '  read numbers of Micropulses Up when U command
+            If (replyletter = "U") And (InStr(primres, "Micro") > 0 And InStr(primres, "Sensor") > 0) Then '  read numbers of Micropulses Up when U command
                 pos = InStr(primres, "Micro")
                 posk = InStr(pos, primres, "Sensor")
                 prestr = Microsoft.VisualBasic.Mid(primres, pos + 10, posk - pos - 1 - 5)
@@ -752,7 +752,7 @@ Public Class Motorlab
                 Dim maxpow As Single
                 maxpow = 2.5
                 Dim overallPower, redgreendiff As Single
-                Dim Senecolor As Color
+                Dim powercolor As Color
                 overallPower = powtest
                 If overallPower < 0 Then overallPower = 0
                 If overallPower > maxpow Then overallPower = maxpow
@@ -780,8 +780,8 @@ Public Class Motorlab
                            Microsoft.VisualBasic.Right("00" + Hex(green), 2) +
                            Microsoft.VisualBasic.Right("00" + Hex(blue), 2)
 
-                Senecolor = System.Drawing.ColorTranslator.FromHtml(hexColor)
-                PowerBar.ForeColor = Senecolor
+                powercolor = System.Drawing.ColorTranslator.FromHtml(hexColor)
+                PowerBar.ForeColor = powercolor
                 PowerBar.Value = (100 * overallPower / 2.5)
                 PowerBar.Update()
 
@@ -898,9 +898,9 @@ Public Class Motorlab
     ''' </summary>
     Private Sub tegnwheel(ByVal pos As Single, ByVal count As Integer)
         Dim brede, boxhojde As Integer
-        Dim temp, cirkux, cirkuy, cirkus, radis As Long
-        Dim winkelmax, startvinkel, cirkux2, cirkusx2, cirkuax2 As Single
-        Dim cirkux1, cirkuy1, cirkusx1, cirkuax1 As Single
+        Dim cirkux, cirkuy, innerradis, radis As Long
+        Dim winkelmax, startvinkel, countoffset, outerx, outery As Single
+        Dim vinkel, slutvinkel As Single
         Dim innerx, innery, lockx1, locky1, lockx2, locky2 As Single
         Dim wcount As Integer
         Dim antll As Integer
@@ -915,8 +915,7 @@ Public Class Motorlab
         ' the rim spans y 51 to 202.
         radis = -cirkuy + 0.8 * boxhojde
 
-        temp = radis - 0.6 * boxhojde
-        cirkus = temp
+        innerradis = radis - 0.6 * boxhojde
 
         ' In quadrature mode, one sensor interrupted (state 1 or 2) places the wheel at half a
         ' step; states 0 and 3 keep pos.
@@ -960,63 +959,60 @@ Public Class Motorlab
 
         g.TextRenderingHint = System.Drawing.Text.TextRenderingHint.AntiAliasGridFit
 
-        g.DrawArc(dotpen, cirkux - cirkus, cirkuy - cirkus, 2 * cirkus, 2 * cirkus, 180, 360)
+        g.DrawArc(dotpen, cirkux - innerradis, cirkuy - innerradis, 2 * innerradis, 2 * innerradis, 180, 360)
         g.DrawArc(dotpen, cirkux - radis, cirkuy - radis, 2 * radis, 2 * radis, 180, 360)
 
-        cirkux1 = 0    '  center of circle
-        cirkuy1 = 0
-
-        cirkusx1 = cirkux1 + startvinkel
+        vinkel = startvinkel
         ' The span covers 7*winkelmax, which gives 14 spokes at 0.5*winkelmax spacing.
-        cirkuax1 = cirkusx1 + 7 * winkelmax
+        slutvinkel = vinkel + 7 * winkelmax
 
         If lastretning = 0 And fullstep = 1 And lastdist <> 0 Then   '  wheel in fullpos before direction changed so move half a step
-            cirkusx1 = cirkusx1 - 0.5 * winkelmax  '   only for halfstep or quadstep
+            vinkel = vinkel - 0.5 * winkelmax  '   only for halfstep or quadstep
         End If
-        ' Since wcount = count + cirkux2 - 1, labels start 7 below count in halfstep mode and 4
-        ' below in fullstep mode.
-        cirkux2 = -6
+        ' Since wcount = count + countoffset - 1, labels start 7 below count in halfstep mode and
+        ' 4 below in fullstep mode.
+        countoffset = -6
         If fullstep = 1 Then
-            cirkux2 = -3
+            countoffset = -3
         End If
         antll = 0
 
         ' wheel diagram update
-        While cirkusx1 < cirkuax1
-            wcount = CInt(count + cirkux2 - 1)
-            innerx = cirkus * Cos(Atan(1) * (0 + cirkusx1) / 45) + cirkux
-            innery = (-cirkus) * Sin(Atan(1) * (0 + cirkusx1) / 45) + cirkuy
-            cirkusx2 = radis * Cos(Atan(1) * (0 + cirkusx1) / 45) + cirkux
-            cirkuax2 = (-radis) * Sin(Atan(1) * (0 + cirkusx1) / 45) + cirkuy
+        While vinkel < slutvinkel
+            wcount = CInt(count + countoffset - 1)
+            innerx = innerradis * Cos(Atan(1) * vinkel / 45) + cirkux
+            innery = (-innerradis) * Sin(Atan(1) * vinkel / 45) + cirkuy
+            outerx = radis * Cos(Atan(1) * vinkel / 45) + cirkux
+            outery = (-radis) * Sin(Atan(1) * vinkel / 45) + cirkuy
             ' The parity of sensorstate decides which alternate spokes are filled, so a sensor
             ' change shifts the pattern by one spoke.
             If (antll + sensorstate) Mod 2 = 0 Then
-                g.DrawLine(hojdepen, CInt(innerx), CInt(innery), CInt(cirkusx2), CInt(cirkuax2))
+                g.DrawLine(hojdepen, CInt(innerx), CInt(innery), CInt(outerx), CInt(outery))
                 If fullstep = 1 Then
-                    lockx1 = cirkus * Cos(Atan(1) * (0 + cirkusx1 - 0.27 * winkelmax) / 45) + cirkux
-                    locky1 = (-cirkus) * Sin(Atan(1) * (0 + cirkusx1 - 0.27 * winkelmax) / 45) + cirkuy
-                    lockx2 = radis * Cos(Atan(1) * (0 + cirkusx1 - 0.27 * winkelmax) / 45) + cirkux
-                    locky2 = (-radis) * Sin(Atan(1) * (0 + cirkusx1 - 0.27 * winkelmax) / 45) + cirkuy
+                    lockx1 = innerradis * Cos(Atan(1) * (vinkel - 0.27 * winkelmax) / 45) + cirkux
+                    locky1 = (-innerradis) * Sin(Atan(1) * (vinkel - 0.27 * winkelmax) / 45) + cirkuy
+                    lockx2 = radis * Cos(Atan(1) * (vinkel - 0.27 * winkelmax) / 45) + cirkux
+                    locky2 = (-radis) * Sin(Atan(1) * (vinkel - 0.27 * winkelmax) / 45) + cirkuy
                     g.DrawLine(lockpen, CInt(lockx1), CInt(locky1), CInt(lockx2), CInt(locky2))
                 End If
             ElseIf qstep = 1 And (antll + sensorstate) Mod 2 = 1 Then  '   Quadrature step position un-interrupted sensor
-                lockx1 = cirkus * Cos(Atan(1) * (0 + cirkusx1 - 0.27 * winkelmax) / 45) + cirkux
-                locky1 = (-cirkus) * Sin(Atan(1) * (0 + cirkusx1 - 0.27 * winkelmax) / 45) + cirkuy
-                lockx2 = (cirkus + radis) / 2 * Cos(Atan(1) * (0 + cirkusx1 - 0.27 * winkelmax) / 45) + cirkux
-                locky2 = (-radis) * Sin(Atan(1) * (0 + cirkusx1 - 0.27 * winkelmax) / 45) + cirkuy
+                lockx1 = innerradis * Cos(Atan(1) * (vinkel - 0.27 * winkelmax) / 45) + cirkux
+                locky1 = (-innerradis) * Sin(Atan(1) * (vinkel - 0.27 * winkelmax) / 45) + cirkuy
+                lockx2 = (innerradis + radis) / 2 * Cos(Atan(1) * (vinkel - 0.27 * winkelmax) / 45) + cirkux
+                locky2 = (-radis) * Sin(Atan(1) * (vinkel - 0.27 * winkelmax) / 45) + cirkuy
             End If
             If fullstep = 0 Then
-                cirkux2 = cirkux2 + 1
-                g.DrawString(Str(wcount), font, Brushes.Black, cirkusx2 - 15, cirkuax2 + 5)
+                countoffset = countoffset + 1
+                g.DrawString(Str(wcount), font, Brushes.Black, outerx - 15, outery + 5)
             Else
                 ' In fullstep mode only every second spoke advances the count and shows a number.
                 If (antll Mod 2 = 0) Then
-                    cirkux2 = cirkux2 + 1
-                    g.DrawString(Str(wcount), font, Brushes.Black, lockx2 + 10, cirkuax2 + 15)
+                    countoffset = countoffset + 1
+                    g.DrawString(Str(wcount), font, Brushes.Black, lockx2 + 10, outery + 15)
                 End If
             End If
             antll = antll + 1
-            cirkusx1 = cirkusx1 + 0.5 * winkelmax
+            vinkel = vinkel + 0.5 * winkelmax
         End While
 
         g.DrawLine(orgpen, CSng(wheelbox.Size.Width / 2), 0, CSng(wheelbox.Size.Width / 2), wheelbox.Size.Height)
