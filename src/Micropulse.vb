@@ -433,12 +433,12 @@ Public Class Micropulse
     End Sub
 
     ''' <summary>
-    ''' Enter is detected by GetAsyncKeyState(13), the physical key state, not by e.KeyCode.
+    ''' Enter is detected by GetAsyncKeyState, the physical key state, not by e.KeyCode.
     ''' Non-numeric text gives Val 0 and is raised to the slider Minimum of 1; text above the
     ''' Maximum of 1000 is lowered to it.
     ''' </summary>
     Private Sub uplengthshow_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles uplengthshow.KeyDown
-        If Motorlab.GetAsyncKeyState(13) <> 0 Then
+        If Motorlab.GetAsyncKeyState(Windows.Forms.Keys.Enter) <> 0 Then
             If Val(uplengthshow.Text) < 1 Then
                 uplengthshow.Text = Str(1)
             End If
@@ -452,7 +452,7 @@ Public Class Micropulse
     End Sub
 
     Private Sub Drivervoltageshow_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Drivervoltageshow.KeyDown
-        If Motorlab.GetAsyncKeyState(13) <> 0 Then
+        If Motorlab.GetAsyncKeyState(Windows.Forms.Keys.Enter) <> 0 Then
             Dim d1 As Single
             ' Clamped to the slider range 0..5000 before it is written to the device.
             d1 = Val(Drivervoltageshow.Text)
@@ -486,7 +486,7 @@ Public Class Micropulse
     End Sub
 
     Private Sub upintervalshow_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles upintervalshow.KeyDown
-        If Motorlab.GetAsyncKeyState(13) <> 0 Then
+        If Motorlab.GetAsyncKeyState(Windows.Forms.Keys.Enter) <> 0 Then
             ' Clamped to the slider range 0..5000, as the voltage is.
             If Val(upintervalshow.Text) < 0 Then upintervalshow.Text = Str(0)
             If Val(upintervalshow.Text) > 5000 Then upintervalshow.Text = Str(5000)
@@ -556,11 +556,10 @@ Public Class Micropulse
         If quietmode = 1 Then Motorlab.SendContCom("Q")
     End Sub
     ''' <summary>
-    ''' Keys are read with GetAsyncKeyState: 40 (Down) and 38 (Up) walk comstack, 13 (Enter) runs
-    ''' the command.
+    ''' Keys are read with GetAsyncKeyState: Down and Up walk comstack, Enter runs the command.
     ''' </summary>
     Private Sub mmcommand_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles mmcommand.KeyDown
-        If Motorlab.GetAsyncKeyState(40) <> 0 Then
+        If Motorlab.GetAsyncKeyState(Windows.Forms.Keys.Down) <> 0 Then
             ' comstd has Count + 2 slots and stackidx stops at Count, so indexing stays in range;
             ' the slot at Count holds Nothing, so stepping past the last entry clears the box.
             Dim comstd(Motorlab.comstack.Count + 1) As String
@@ -573,7 +572,7 @@ Public Class Micropulse
             mmcommand.Text = Motorlab.ManuelCommand.Text
             mmcommand.Update()
         End If
-        If Motorlab.GetAsyncKeyState(38) <> 0 Then
+        If Motorlab.GetAsyncKeyState(Windows.Forms.Keys.Up) <> 0 Then
             Dim comstd(Motorlab.comstack.Count + 1) As String
             If Motorlab.stackidx > 0 Then
                 Motorlab.stackidx = Motorlab.stackidx - 1
@@ -586,7 +585,7 @@ Public Class Micropulse
         End If
         ' runmmcom = 1 runs the command without Enter; the jog buttons set it around their own
         ' call.
-        If Motorlab.GetAsyncKeyState(13) Or runmmcom = 1 Then
+        If Motorlab.GetAsyncKeyState(Windows.Forms.Keys.Enter) Or runmmcom = 1 Then
             runmmcommand(sender, e)
         End If
 
