@@ -28,9 +28,7 @@ Public Class Micropulse
         Dim oldpic As Image = sensordot.Image
         Dim sensorpic1 As New Bitmap(50, 40)
         Dim g As Graphics = Graphics.FromImage(sensorpic1)
-        Dim mypen As New Pen(Color.Red, 1)
         Dim Letters As Font = New Font("Microsoft Sans Serif", 8)
-        Dim Letter2 As Font = New Font("Microsoft Sans Serif", 4)
         g.TextRenderingHint = System.Drawing.Text.TextRenderingHint.AntiAliasGridFit
         If Motorlab.qstep = 0 Then
             If state = 0 Then
@@ -63,9 +61,7 @@ Public Class Micropulse
             End Select
         End If
         g.Dispose()
-        mypen.Dispose()
         Letters.Dispose()
-        Letter2.Dispose()
         sensordot.Image = sensorpic1
         sensordot.Update()
         If oldpic IsNot Nothing Then oldpic.Dispose()
@@ -78,7 +74,6 @@ Public Class Micropulse
 
         Dim uprdrawstep As Single
         Dim tabwidth As Integer
-        Dim xdiff2 As Single
         Dim tabs(15) As Integer
         Dim uprdrawstepf As Single
         Dim grafbredde As Integer = Micropulsegraphic.Size.Width
@@ -93,7 +88,6 @@ Public Class Micropulse
             tabs(x) = tabs(1) + (x - 1) * 0.1111111111111111 * (grafbredde - (2 * tabs(1)))
         Next x
         tabwidth = 0.1111111111111111 * (grafbredde - (2 * tabs(1)))
-        Dim xdiff As Long, ydiff As Long
         Dim base2ystep As Integer
         ' Screen y grows downward, so the high level is base2ystep and the low level basey1: 19
         ' and 94 px for a 188 px box.
@@ -101,13 +95,8 @@ Public Class Micropulse
         basey1 = 0.5 * grafhojde 'Y-Offset for step 1 und 3
 
         Dim g As Graphics = Graphics.FromImage(Bitm)
-        Dim kurvepen0 As New Pen(Color.Blue, CInt(0.5 * xdiff * Math.Tan(Math.Atan(1) * xdiff2 / 45)))
-        Dim kurvepen As New Pen(Color.Blue, ydiff)
         Dim kurvepenln As New Pen(Color.Blue, 1)
-        Dim myPen As New Pen(Color.Black, 1)
         Dim myPen3 As New Pen(Color.Black, 3)
-        Dim myPen4 As New Pen(Color.LightGreen, 4)
-        Dim myPenro As New Pen(Color.Red, 2)
 
         Dim Letters2 As Font = New Font("Microsoft Sans Serif", CInt(4 + grafhojde / 40))
         Dim Letters3 As Font = New Font("Microsoft Sans Serif", CInt(4 + grafhojde / 20))
@@ -187,9 +176,8 @@ Public Class Micropulse
         g.DrawString("← CCW", Letters3, Brushes.Black, CInt(tabs(1) - tabwidth * 0.4), CInt(basey1 + grafhojde * 0.05))
 
         g.Dispose()
-        For Each p As Pen In {kurvepen0, kurvepen, kurvepenln, myPen, myPen3, myPen4, myPenro}
-            p.Dispose()
-        Next
+        kurvepenln.Dispose()
+        myPen3.Dispose()
         Letters2.Dispose()
         Letters3.Dispose()
         Dim oldgraphic As Image = Micropulsegraphic.Image
@@ -282,8 +270,6 @@ Public Class Micropulse
 
         Dim ratio As Single
         Dim motpos As Integer
-        Dim calstate As Integer
-        calstate = iscalibrated
         micstate = 0
         motpos = Motorlab.curmotorpos()
         micpulsmotorconfig.Text = "Calibrating at position" + Str(motpos)

@@ -59,7 +59,7 @@ Public Class Motorlab
     ''' not parsed by SendContCom.
     ''' </summary>
     Private Function read_data_until_hak(ByVal maxtid As Integer) As String
-        Dim antal, startut, i As Integer
+        Dim i As Integer
         Dim res As String = ""
         Dim t, linjeslut, steptime As Integer
         Dim prestr As Integer
@@ -72,7 +72,6 @@ Public Class Motorlab
 
         res = ""
         i = 0
-        startut = 1
 
         Dim read_string As String
         While i = 0
@@ -119,12 +118,9 @@ Public Class Motorlab
             ' at least 1 ms, or 11 ms while waiting after "<", so the real wait is at least maxtid
             ' ms. A reply that stops before its prompt also ends with the timeout.
             cntsec = cntsec + 1
-            startut = cntsec * (1 + 5)  ' max ventetid første 100 tegn i total cntsec*1+5 ms
-            If startut < 0 Then startut = 0
-            If startut > antal Then startut = antal
 
             ' else (i=0) timeout fortsætter loop
-            If (cntsec * 1) > maxtid Then i = 3 : res = "No response - timeout in " & Str(maxtid) & "ms :" & res
+            If cntsec > maxtid Then i = 3 : res = "No response - timeout in " & Str(maxtid) & "ms :" & res
             ' Escape pulses DTR for 10 ms and leaves it cleared, its resting level from
             ' OpenCommPort. The loop still waits for the prompt or the timeout.
             If GetAsyncKeyState(Windows.Forms.Keys.Escape) Then
@@ -227,7 +223,7 @@ Public Class Motorlab
                     posk = InStr(posm, motorrespons, "by")
                     ' contversion joins the text between "***" and "by" with the word after the
                     ' next ". ". Both markers must be present, or Mid gets a negative length.
-                    contversion = Mid(motorrespons, posm + 0, posk - posm - 1)
+                    contversion = Mid(motorrespons, posm, posk - posm - 1)
 
                     posm = InStr(posk, motorrespons, ". ")
                     posk = InStr(posm + 3, motorrespons, " ")
@@ -324,7 +320,7 @@ Public Class Motorlab
     ''' </summary>
     Public Sub OpenCommPort()
 
-        Dim devCount As New Long
+        Dim devCount As Long
         Dim DevIdx As Long
         Dim Buffer As String
         Dim tmp As Long
@@ -522,7 +518,7 @@ Public Class Motorlab
     ''' </summary>
     Public Sub SendContCom(ByVal comstring)
         Dim pos, posk, posm As Integer
-        Dim read_string, replyletter, lskat1 As String
+        Dim read_string, replyletter As String
         Dim prestr As String
         Dim retmom As Integer
         Dim restx As String
@@ -556,11 +552,10 @@ Public Class Motorlab
         End If
 
 
-        lskat1 = comstring + vbCr
-        Call Write_Data_String(lskat1)
+        Call Write_Data_String(comstring + vbCr)
         ' The timeout is twice the last step time, in loop passes; the default 3000 gives 6000.
         If curstepus < 10 Then curstepus = 3000
-        maxwtime = curstepus * (2)
+        maxwtime = curstepus * 2
 
         ' "P" replies are not read up to the prompt; they get one read after a fixed 250 ms.
         If Microsoft.VisualBasic.Left(comstring, 1) = "P" Then
@@ -579,7 +574,7 @@ Public Class Motorlab
                     If (posm > 0) Then
                         posm = posm + 4
                         posk = InStr(posm, motorrespons, "by")
-                        contversion = Mid(motorrespons, posm + 0, posk - posm - 1)
+                        contversion = Mid(motorrespons, posm, posk - posm - 1)
 
                         posm = InStr(posk, motorrespons, ". ")
                         posk = InStr(posm + 3, motorrespons, " ")
@@ -652,7 +647,7 @@ Public Class Motorlab
             pos = InStr(primres, "ensor")
             If pos > 0 Then
                 posk = InStr(pos, primres, vbLf)
-                prestr = Microsoft.VisualBasic.Mid(primres, pos, InStr(pos, primres, vbLf) - pos)
+                prestr = Microsoft.VisualBasic.Mid(primres, pos, posk - pos)
                 prestr = Regex.Replace(prestr, "[^-\d]", "")
                 sensorstate = Val(prestr)
             End If
@@ -660,7 +655,7 @@ Public Class Motorlab
             pos = InStr(primres, "(us)")
             If pos > 0 Then
                 posk = InStr(pos, primres, vbLf)
-                prestr = Microsoft.VisualBasic.Mid(primres, pos, InStr(pos, primres, vbLf) - pos)
+                prestr = Microsoft.VisualBasic.Mid(primres, pos, posk - pos)
                 prestr = Regex.Replace(prestr, "[^-\d]", "")
                 steptimeus = Val(prestr)
             End If
@@ -668,7 +663,7 @@ Public Class Motorlab
             pos = InStr(primres, "mA")
             If pos > 0 Then
                 posk = InStr(pos, primres, vbLf)
-                prestr = Microsoft.VisualBasic.Mid(primres, pos, InStr(pos, primres, vbLf) - pos)
+                prestr = Microsoft.VisualBasic.Mid(primres, pos, posk - pos)
                 prestr = Regex.Replace(prestr, "[^-\d]", "")
                 curmA = Val(prestr)
                 ' With step time 0 the current is shown as 0.
@@ -767,11 +762,11 @@ Public Class Motorlab
                 Select Case redgreendiff
                     Case Is <= 0.5F
                         red = 0
-                        green = CType(255 * redgreendiff * 2, Byte)
-                        blue = CType((255 - green), Byte)
+                        green = 255 * redgreendiff * 2
+                        blue = 255 - green
                     Case Else  '   >0.5F
-                        red = CType((255 * (redgreendiff - 0.5) * 2), Byte)
-                        green = CType((255 - red), Byte)
+                        red = 255 * (redgreendiff - 0.5) * 2
+                        green = 255 - red
                         blue = 0
                 End Select
                 ' Each channel is padded to two hex digits.
@@ -782,7 +777,7 @@ Public Class Motorlab
 
                 powercolor = System.Drawing.ColorTranslator.FromHtml(hexColor)
                 PowerBar.ForeColor = powercolor
-                PowerBar.Value = (100 * overallPower / 2.5)
+                PowerBar.Value = 100 * overallPower / maxpow
                 PowerBar.Update()
 
                 Currentwarning.Visible = False
@@ -949,8 +944,6 @@ Public Class Motorlab
         ' The width is about the rim distance between neighbouring spokes (about 55 px in the
         ' example), so filled alternate spokes form solid blocks.
         Dim hojdepen As New Pen(Color.Blue, CInt(0.5 * radis * Tan(Atan(1) * winkelmax / 45)))
-        Dim evenpen As New Pen(Color.Green, CInt(0.5 * radis * Tan(Atan(1) * winkelmax / 45)))
-        Dim oddpen As New Pen(Color.Orange, CInt(0.5 * radis * Tan(Atan(1) * winkelmax / 45)))
         Dim dotpen As New Pen(Color.Blue, CInt(boxhojde / 30))
         Dim edgepen As New Pen(Color.Black, 1)
         Dim lockpen As New Pen(Color.LightGreen, 4)
@@ -1064,7 +1057,7 @@ Public Class Motorlab
         VSdisplay.Text = FormatNumber(Vs_TrackBar.Value, 0)
         VSdisplay.Update()
         g.Dispose()
-        For Each p As Pen In {hojdepen, evenpen, oddpen, dotpen, edgepen, lockpen, orgpen}
+        For Each p As Pen In {hojdepen, dotpen, edgepen, lockpen, orgpen}
             p.Dispose()
         Next
         font.Dispose()
@@ -1239,7 +1232,7 @@ Public Class Motorlab
             Lognone.Checked = True
             Currentwarning.Visible = False
             ' The last pass runs at VS 5000, because the test still sees 4900 < 4950.
-            While value < tunerpm And speedvs < (4950)
+            While value < tunerpm And speedvs < 4950
 
                 temp = value
                 dotopp = dotopp + 1
@@ -1252,8 +1245,6 @@ Public Class Motorlab
                 If value > 3 Then
                     corx = True
                 End If
-                curmA = curmA
-
                 Vs_TrackBar.Value = speedvs
                 If value < 100 And value > 0 Then
                     speedbar.Value = value
@@ -1549,12 +1540,10 @@ Public Class Motorlab
         g = Graphics.FromImage(bt)
 
         Dim linepen As New Pen(Color.Blue, 1)   '   plot line between samples
-        Dim zeropen As New Pen(Color.Black, 1)  '   zero line
         Dim mainpen As New Pen(Color.Black, 3)  '   main vertical line
         Dim linepen0 As New Pen(Color.LightGreen, 1)    '   skala line 0.5V
         Dim linepen1 As New Pen(Color.Red, 2)   '   main line
-        Dim linepen2 As New Pen(Color.Red, 1)   '   line Smax
-        Dim linepen3 As New Pen(Color.Red, 1)    '   line Smin
+        Dim linepen3 As New Pen(Color.Red, 1)    '   lines Smax and Smin
         Dim font As New Font("Microsoft Sans Serif", CInt(4 + boxhojde / 40))
 
         linepen3.DashStyle = Drawing2D.DashStyle.DashDot
@@ -1580,7 +1569,7 @@ Public Class Motorlab
 
         totsteps = UBound(sensval) - LBound(sensval)
         ' With width 442 and 50 samples, plotting starts at x 44 and points are 8 px apart.
-        tickDist = (brede - point_x) / (totsteps + 0)
+        tickDist = (brede - point_x) / totsteps
         radis = 2
         prev_y = 0
         prev_x = -1
@@ -1591,7 +1580,7 @@ Public Class Motorlab
             cur_x = point_x + tickDist * (i - 1)
             g.FillEllipse(Brushes.Red, CSng(cur_x - radis), CSng(point_y - radis), CSng(radis * 2), CSng(radis * 2))
             If (i > 1) Then
-                g.DrawLine(linepen, CType(prev_x, Single), CType(prev_y, Single), CType(cur_x, Single), CType(point_y, Single))
+                g.DrawLine(linepen, prev_x, prev_y, cur_x, point_y)
             End If
             If sensval(i) > Smax Then
                 Smax = sensval(i)
@@ -1603,13 +1592,13 @@ Public Class Motorlab
             prev_y = point_y
         Next i
 
-        g.DrawLine(linepen3, point_x - 0, CSng(boxhojde - (Smax - Vmin) / VertStep), brede, CSng(boxhojde - (Smax - Vmin) / VertStep))
-        g.DrawLine(linepen3, point_x - 0, CSng(boxhojde - (Smin - Vmin) / VertStep), brede, CSng(boxhojde - (Smin - Vmin) / VertStep))
+        g.DrawLine(linepen3, point_x, CSng(boxhojde - (Smax - Vmin) / VertStep), brede, CSng(boxhojde - (Smax - Vmin) / VertStep))
+        g.DrawLine(linepen3, point_x, CSng(boxhojde - (Smin - Vmin) / VertStep), brede, CSng(boxhojde - (Smin - Vmin) / VertStep))
         g.DrawLine(linepen1, brede - 5, CSng(boxhojde - (Smax - Vmin) / VertStep), brede - 5, CSng(boxhojde - (Smin - Vmin) / VertStep))
         ' Short mark at the midpoint between the highest and lowest sample.
         g.DrawLine(linepen1, brede - 8, CSng(boxhojde - (((Smin + Smax) / 2) - Vmin) / VertStep), brede, CSng(boxhojde - (((Smin + Smax) / 2) - Vmin) / VertStep))
         g.Dispose()
-        For Each p As Pen In {linepen, zeropen, mainpen, linepen0, linepen1, linepen2, linepen3}
+        For Each p As Pen In {linepen, mainpen, linepen0, linepen1, linepen3}
             p.Dispose()
         Next
         font.Dispose()
