@@ -232,7 +232,7 @@ Public Class Motorlab
                     cver.Visible = True
                 End If
             End If
-            If (InStr(primres.ToUpper, "WARNING")) > 1 Then
+            If InStr(primres.ToUpper, "WARNING") > 1 Then
                 Call addtoinfo(primres, Color.Black)
             End If
             PowerIsOn = 1
@@ -265,7 +265,7 @@ Public Class Motorlab
             pontext.Update()
             ' A stored VS outside the trackbar range of 0 to 5000 makes the Value setter throw
             ' ArgumentOutOfRangeException.
-            Vs_TrackBar.Value = (Readmem("D", 16))
+            Vs_TrackBar.Value = Readmem("D", 16)
             VSdisplay.Text = Vs_TrackBar.Value
             vuquick.Text = Trim(Str(Readmem("", 18)))
             suquick.Text = Trim(Str(Readmem("", 19)))
@@ -904,7 +904,7 @@ Public Class Motorlab
         brede = wheelbox.Size.Width
         boxhojde = wheelbox.Size.Height
 
-        cirkux = (brede / 2)
+        cirkux = brede / 2
         cirkuy = -6 * boxhojde
         ' With a box height of 252: centre y is -1512, outer radius 1714, inner radius 1563, so
         ' the rim spans y 51 to 202.
@@ -1168,19 +1168,19 @@ Public Class Motorlab
     Private Sub vuquick_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles vuquick.KeyDown
         If GetAsyncKeyState(Windows.Forms.Keys.Enter) Then
             ' The text goes to the controller as typed, with no number check.
-            Call SendContCom("W" & (Trim(vuquick.Text)) & "@18")
+            Call SendContCom("W" & Trim(vuquick.Text) & "@18")
         End If
     End Sub
 
     Private Sub suquick_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles suquick.KeyDown
         If GetAsyncKeyState(Windows.Forms.Keys.Enter) Then
-            Call SendContCom("W" & (Trim(suquick.Text)) & "@19")
+            Call SendContCom("W" & Trim(suquick.Text) & "@19")
         End If
     End Sub
 
     Private Sub vdquick_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles vdquick.KeyDown
         If GetAsyncKeyState(Windows.Forms.Keys.Enter) Then
-            Call SendContCom("W" & (Trim(vdquick.Text)) & "@20")
+            Call SendContCom("W" & Trim(vdquick.Text) & "@20")
         End If
     End Sub
 
@@ -1188,7 +1188,7 @@ Public Class Motorlab
     Private Sub sdquick_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles sdquick.KeyDown
         If GetAsyncKeyState(Windows.Forms.Keys.Enter) Then
 
-            Call SendContCom("W" & (Trim(sdquick.Text)) & "@21")
+            Call SendContCom("W" & Trim(sdquick.Text) & "@21")
 
         End If
     End Sub
@@ -1219,7 +1219,7 @@ Public Class Motorlab
             corx = False
             sensu = 0.01
 
-            tunerpm = (Val(tunerpmbox.Text))
+            tunerpm = Val(tunerpmbox.Text)
             ' Targets below 1 RPM are raised to 1.
             If tunerpm < 1.0 Then tunerpm = 1.0
             voff = 5000
