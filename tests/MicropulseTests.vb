@@ -1,5 +1,5 @@
 ''' <summary>
-''' Micropulse's jobs, opened from Motorlab's button and driving Motorlab as the program does.
+''' Micropulse's tasks, opened from Motorlab's button and driving Motorlab as the program does.
 ''' </summary>
 Public Class MicropulseTests
     ''' <summary>

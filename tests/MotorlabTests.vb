@@ -1,5 +1,5 @@
 ''' <summary>
-''' Motorlab's jobs, driven on the program's own forms against the stand-ins in stubs/.
+''' Motorlab's tasks, driven on the program's own forms against the stand-ins in stubs/.
 ''' </summary>
 Public Class MotorlabTests
     Friend Shared Sub Powered(ByVal lab As Motorlab)
